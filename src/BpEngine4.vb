@@ -78,7 +78,7 @@ Public Class BpEngine4
         sApiKey = "YOUR_TEST_API_KEY"
       Else
         ' Url del servizio per ambiente di produzione
-        oEndpointAddress = New System.ServiceModel.EndpointAddress("https://servizi.youdox.it/fatturazione/api/ExchangeService.svc")
+        oEndpointAddress = New System.ServiceModel.EndpointAddress(My.Settings.WnEngine4_GARRITIX_Exchange_ExchangeService)
         ' Api key per produzione
         sApiKey = "YOUR_PRODUCTION_API_KEY"
       End If
@@ -246,7 +246,7 @@ Public Class BpEngine4
         sApiKey = "YOUR_TEST_API_KEY"
       Else
         ' Url del servizio per ambiente di produzione
-        oEndpointAddress = New System.ServiceModel.EndpointAddress("https://servizi.youdox.it/fatturazione/api/ExchangeService.svc")
+        oEndpointAddress = New System.ServiceModel.EndpointAddress(My.Settings.WnEngine4_GARRITIX_Exchange_ExchangeService)
         ' Api key per produzione
         sApiKey = "YOUR_PRODUCTION_API_KEY"
       End If
@@ -384,7 +384,7 @@ Public Class BpEngine4
   Private Shared Sub FE_AttachmentTag_filexml_replace()
     Dim sXml As String = ""
 
-    sXml = CStr(DbRead(Nothing, "dbo.[uspFepaDoc_xml]", AppConvertAsEnum.AppConvert_Text, New Object() {1, m_FeDocUniq}))
+    sXml = CStr(DbRead(Nothing, "dbo.[uspFepaDoc_xml]", "", AppConvertAsEnum.AppConvert_Text, New Object() {1, m_FeDocUniq}))
     If Not String.IsNullOrEmpty(sXml) Then
       Dim sAttachmentTags As String = m_FeAttachmentTags & vbNewLine & "</FatturaElettronicaBody>"
       ' Every occurrence of the closing body tag gets the same attachment block just before it, so

@@ -36,7 +36,7 @@ Public Class frmSwConfig
     Dim DbConn As String = DbConnDatabase(AppDatabaseEnum.AppSystem)
     Dim SQL_Modules As String = "Select ModuleID + ': ' + ModuleDes From [AppModule] Where IsNull(ModuleHide, 0) = 0 Order By SortID"
 
-    Dim DbValue As Object = DbRead(Me, "Select CnfValue From dbo.[sys_db_cnf]", DbConn, AppConvertAsEnum.AppAsText)
+    Dim DbValue As Object = DbRead(Me, "Select CnfValue From dbo.[sys_db_cnf]", DbConn, AppConvertAsEnum.AppConvert_Text)
     ' The stored value is "BITs|Sessions" passed through DorvadexStringHEX. True is used here and
     ' False when saving, so the two calls must stay paired.
     DbValue = DorvadexStringHEX(CStr(DbValue), True)
@@ -62,7 +62,7 @@ Public Class frmSwConfig
 
       Do While VistaDbReader.Read
 
-        VistaDbReaderText = CvAs(VistaDbReader.Item(0), AppConvertAsEnum.AppAsText)
+        VistaDbReaderText = CvAs(VistaDbReader.Item(0), AppConvertAsEnum.AppConvert_Text)
         VistaDbReaderToken = "," & VistaDbReaderText.Split(":"c)(0) & ","
         VistaDbReaderCheck = (InStr(BITs_ModuleIDs, VistaDbReaderToken, CompareMethod.Text) <> 0)
 
@@ -199,7 +199,7 @@ Public Class frmSwConfig
       If Not String.IsNullOrEmpty(Token) = True Then
         ' Quotes are doubled so a token cannot break the SQL literal. A missing or hidden module
         ' returns 0 and sets no bit.
-        BitID = VistaDbRead(Replace(SRV_SqlText, "{TOKEN}", Replace(Token, "'", "''"), 1, -1, CompareMethod.Text), App.SystemVDB, DbValueConvertAsEnum.AppAsNumber)
+        BitID = VistaDbRead(Replace(SRV_SqlText, "{TOKEN}", Replace(Token, "'", "''"), 1, -1, CompareMethod.Text), App.SystemVDB, AppConvertAsEnum.AppConvert_Int)
         If Not BitID = 0 Then Mid(psRetValue, BitID, 1) = "1"
       End If
     Next
@@ -219,7 +219,7 @@ Public Class frmSwConfig
         Case Else
           If Mid(psBits, I, 1) = "1" Then
             Dim Token As String = ""
-            Token = VistaDbRead(Replace(SRV_SqlText, "{BIT}", I.ToString), App.SystemVDB, DbValueConvertAsEnum.AppAsText)
+            Token = VistaDbRead(Replace(SRV_SqlText, "{BIT}", I.ToString), App.SystemVDB, AppConvertAsEnum.AppConvert_Text)
             If Not String.IsNullOrEmpty(Token) = True Then
               psRetValue &= "," & Token
             End If
