@@ -304,6 +304,7 @@ Public Class BpEngine4
     Dim oReader As SqlDataReader = Nothing
 
     m_FeDocUniq = piDocUniq
+    m_FeRptID = "" : m_FeRptName = "" : m_FeAttachIDs = "" : m_FeAttachmentTags = ""
     If DbReaderOpen(oReader, "dbo.[uspFepaDoc_xml_OnBuilt]", False, New Object() {1, m_FeDocUniq}) Then
       With oReader
         ' With several rows, the values of the last row are the ones kept.

@@ -267,21 +267,33 @@ Public Class frmSwConfig
 
 #End Region
 
+  ''' <summary>
+  ''' Mono 6.8 no longer hands a URL to the desktop's opener (xdg-open) from Process.Start, so
+  ''' there it is called directly.
+  ''' </summary>
+  Private Sub UrlOpen(ByVal psUrl As String)
+    Try
+      System.Diagnostics.Process.Start(psUrl)
+    Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+      System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("xdg-open", """" & psUrl & """") With {.UseShellExecute = False})
+    End Try
+  End Sub
+
   Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoNumber.LinkClicked
 
-    Call System.Diagnostics.Process.Start("tel:0100000000")
+    Call UrlOpen("tel:0100000000")
 
   End Sub
 
   Private Sub linkInfoWebsite_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoWebsite.LinkClicked
 
-    Call System.Diagnostics.Process.Start("https://www.fabrikam.example/Contatti")
+    Call UrlOpen("https://www.fabrikam.example/Contatti")
 
   End Sub
 
   Private Sub LinkLabel1_LinkClicked_1(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoEmail.LinkClicked
 
-    Call System.Diagnostics.Process.Start("mailto:info@fabrikam.example?subject=Rinnovo%20Licenza%20BEE.P&cc=backoffice@fabrikam.example")
+    Call UrlOpen("mailto:info@fabrikam.example?subject=Rinnovo%20Licenza%20BEE.P&cc=backoffice@fabrikam.example")
 
   End Sub
 

@@ -20,6 +20,7 @@ Public Class SwConfigTests
     Private BoxesClosed As Integer
 
     Public Sub New()
+        TestSetup.Configure()
         Using c = Conn("BpDataSystem"), r = New SqlCommand("Select CnfDate, CnfValue From [sys_db_cnf]", c).ExecuteReader()
             r.Read()
             Kept = {r(0), r(1)}

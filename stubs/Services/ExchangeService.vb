@@ -10,6 +10,8 @@ Imports System.Xml.Linq
 Imports Microsoft.AspNetCore.Builder
 Imports Microsoft.AspNetCore.Hosting
 Imports Microsoft.AspNetCore.Http
+Imports Microsoft.Extensions.DependencyInjection
+Imports Microsoft.Extensions.Hosting
 Imports Microsoft.Extensions.Logging
 
 Public Module ExchangeService
@@ -31,12 +33,24 @@ Public Module ExchangeService
         exchangeDir = Path.Combine(dataDir, "exchange")
         Dim builder = WebApplication.CreateBuilder()
         builder.Logging.ClearProviders()
+        ' No console lifetime: it would take SIGTERM over, and the host program would not end on it.
+        builder.Services.AddSingleton(Of IHostLifetime, NoLifetime)()
         builder.WebHost.ConfigureKestrel(
             Sub(k) k.ListenLocalhost(8443, Sub(l) l.UseHttps(Path.Combine(dataDir, "localhost.pfx"), "dorvadex")))
         Dim app = builder.Build()
         app.MapPost("/ExchangeService.svc", Function(ctx As HttpContext) HandleAsync(ctx))
         app.StartAsync().Wait()
     End Sub
+
+    Private Class NoLifetime
+        Implements IHostLifetime
+        Public Function WaitForStartAsync(t As Threading.CancellationToken) As Task Implements IHostLifetime.WaitForStartAsync
+            Return Task.CompletedTask
+        End Function
+        Public Function StopAsync(t As Threading.CancellationToken) As Task Implements IHostLifetime.StopAsync
+            Return Task.CompletedTask
+        End Function
+    End Class
 
     Private Async Function HandleAsync(ctx As HttpContext) As Task
         Dim reply As XElement
