@@ -19,7 +19,7 @@ if [ ${#need[@]} -gt 0 ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
 fi
 
-dotnet build DORVADEX.sln -nologo -v q -clp:ErrorsOnly
+dotnet build DORVADEX.sln -nologo -v q -clp:ErrorsOnly >"$RUN/build.log" || { cat "$RUN/build.log"; exit 1; }
 
 DB_STARTED= SERVICES_PID=
 stop() {
@@ -39,7 +39,10 @@ if ! mariadb-admin ping >/dev/null 2>&1; then
   DB_STARTED=1
   wait_port 3306
 fi
-for f in db/[0-9]*.sql; do mariadb < "$f"; done
+# The tests start from the shipped data; the example keeps what a user put in.
+if [ "${1:-}" = test ] || ! mariadb -e "use BpData" 2>/dev/null; then
+  for f in db/[0-9]*.sql; do mariadb < "$f"; done
+fi
 rm -f "$RUN/BpSystem.vdb6" && sqlite3 "$RUN/BpSystem.vdb6" < db/system.sql
 
 if [ ! -f "$RUN/localhost.pfx" ]; then

@@ -46,7 +46,7 @@ Module Program
   End Sub
 
   Private Sub m_Vies_VatCheckOnResult(ByVal ResultID As Integer, ByRef ResultText As String, ByVal ResultParam As String) Handles m_Vies.VatCheckOnResult
-    Console.WriteLine("VatCheckOnResult " & ResultID & " " & BpViesService.CheckReturn.VatNumber & ": " & Replace(ResultText, "{0}", ResultParam) &
+    Console.WriteLine("VatCheckOnResult " & ResultID & ": " & Replace(ResultText, "{0}", ResultParam) &
                       If(BpViesService.CheckReturn.VatOk, " | " & BpViesService.CheckReturn.ViesVatName & " | " & BpViesService.CheckReturn.ViesVatAddress, "") &
                       If(BpViesService.CheckReturn.ViesVatRequestID <> "", " | " & BpViesService.CheckReturn.ViesVatRequestID, ""))
   End Sub

@@ -9,15 +9,9 @@ Public Class OnBuiltTests
 
   Private Const BodyXml As String = "<FatturaElettronica><FatturaElettronicaHeader/><FatturaElettronicaBody><DatiGenerali/></FatturaElettronicaBody></FatturaElettronica>"
 
-  Private Shared Function Conn(db As String) As SqlConnection
-    Dim c As New SqlConnection("Data Source=" & App.SQLServerName & ";Initial Catalog=" & db & ";User Id=" & App.SQLServerUser & ";Password=" & App.SQLServerPassword)
-    c.Open()
-    Return c
-  End Function
-
   ' A new document with the report and the attachments given (name, content).
   Private Shared Function NewDoc(rptID As String, ParamArray attachs As String()) As Integer
-    Using c = Conn("BpData")
+    Using c = Connect("BpData")
       Dim cmd As New SqlCommand("Insert Into [FepaDoc] (DocFileName, DocFileXML, RptID) Values (@n, @x, @r)", c)
       cmd.Parameters.AddWithValue("@n", "IT01234567890_" & Guid.NewGuid().ToString("N").Substring(0, 5) & ".xml")
       cmd.Parameters.AddWithValue("@x", BodyXml)
@@ -39,7 +33,7 @@ Public Class OnBuiltTests
   ' The stored rows as "Nr|FileName|Description|Content".
   Private Shared Function Rows(doc As Integer) As List(Of String)
     Dim res As New List(Of String)
-    Using c = Conn("BpData")
+    Using c = Connect("BpData")
       Dim cmd As New SqlCommand("Select Nr, FileName, Description, Content From [FepaDocAth] Where DocUniq = @d Order By Nr", c)
       cmd.Parameters.AddWithValue("@d", doc)
       Using rd = cmd.ExecuteReader()
@@ -52,7 +46,7 @@ Public Class OnBuiltTests
   End Function
 
   Private Shared Function StoredXml(doc As Integer) As String
-    Using c = Conn("BpData")
+    Using c = Connect("BpData")
       Dim cmd As New SqlCommand("Select DocFileXML From [FepaDoc] Where DocUniq = @d", c)
       cmd.Parameters.AddWithValue("@d", doc)
       Return CStr(cmd.ExecuteScalar())
@@ -108,7 +102,7 @@ Public Class OnBuiltTests
 
   <Fact>
   Public Sub FailingRecordSource_AlertsAndStoresAttachmentsOnly()
-    Using c = Conn("BpDataSystem")
+    Using c = Connect("BpDataSystem")
       Dim cmd As New SqlCommand("Delete From [SystemReports] Where RptID = @i; Insert Into [SystemReports] (RptID, RptName, RptSource, RptScript) Values (@i, @n, @s, '')", c)
       cmd.Parameters.AddWithValue("@i", "TEST_FAIL")
       cmd.Parameters.AddWithValue("@n", "Broken")

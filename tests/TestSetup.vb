@@ -25,4 +25,13 @@ Public Module TestSetup
     App.SQLServerPassword = oSettings("SQLServerPassword")
     App.SystemVDB = oSettings("SystemVDB")
   End Sub
+
+  ''' <summary>
+  ''' An open connection to a database of the SQL Server stand-in, for the tests' own rows.
+  ''' </summary>
+  Public Function Connect(ByVal psDatabase As String) As SqlClient.SqlConnection
+    Dim oConn As New SqlClient.SqlConnection("Data Source=" & App.SQLServerName & ";Initial Catalog=" & psDatabase & ";User Id=" & App.SQLServerUser & ";Password=" & App.SQLServerPassword)
+    oConn.Open()
+    Return oConn
+  End Function
 End Module
