@@ -45,8 +45,9 @@ if [ "${1:-}" = test ] || ! mariadb -e "use BpData" 2>/dev/null; then
 fi
 rm -f "$RUN/BpSystem.vdb6" && sqlite3 "$RUN/BpSystem.vdb6" < db/system.sql
 
+# A new subject each time, so that the trust store never holds two certificates under one name.
 if [ ! -f "$RUN/localhost.pfx" ]; then
-  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost -addext subjectAltName=DNS:localhost \
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/O=DORVADEX stand-in $(date +%s%N)/CN=localhost" -addext subjectAltName=DNS:localhost \
     -keyout "$RUN/localhost.key" -out "$RUN/localhost.pem" 2>/dev/null
   openssl pkcs12 -export -in "$RUN/localhost.pem" -inkey "$RUN/localhost.key" -out "$RUN/localhost.pfx" -passout pass:dorvadex
 fi
