@@ -11,6 +11,10 @@ Public Class ViesTests
   ' Answers to the YES_NO and RETRY_UNDO questions, in order.
   Private ReadOnly Answers As New Queue(Of Boolean)
 
+  Public Sub New()
+    TestSetup.Configure()
+  End Sub
+
   Private Sub OnMessage(type As BpViesService.CheckMessageTypeEnum, id As Integer, text As String, params As String, ByRef ok As Boolean)
     Messages.Add(id & ":" & params)
     If type = BpViesService.CheckMessageTypeEnum.YES_NO OrElse type = BpViesService.CheckMessageTypeEnum.RETRY_UNDO Then ok = Answers.Dequeue()
