@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.IO.Compression
@@ -27,14 +26,12 @@ Public Class ExchangeTests
     App.AppBits = Nothing ' read again from the stored configuration when next asked for
   End Sub
 
-  ' The library's settings class is Friend: the exchange address is set through its indexer.
-  Private Shared ReadOnly Settings As ApplicationSettingsBase = Type.GetType("DORVADEX.My.MySettings, DORVADEX").GetProperty("Default").GetValue(Nothing)
   Private Shared Property ExchangeUrl As String
     Get
-      Return Settings(UrlSetting)
+      Return TestSetup.Settings(UrlSetting)
     End Get
     Set(value As String)
-      Settings(UrlSetting) = value
+      TestSetup.Settings(UrlSetting) = value
     End Set
   End Property
 

@@ -4,26 +4,27 @@ Imports System.Configuration
 
 ''' <summary>
 ''' The test host on Mono does not load the tests' .config, so its settings are applied here (App's too, which may be filled
-''' before), and
-''' relative paths are taken from the repository root, as in the example run by run.sh.
+''' before), and relative paths are taken from the repository root, as in the example run by run.sh.
 ''' </summary>
 Public Module TestSetup
   Private m_Done As Boolean = False
+
+  ' The library's settings class is Friend: its values are reached through this indexer.
+  Public ReadOnly Settings As ApplicationSettingsBase = Type.GetType("DORVADEX.My.MySettings, DORVADEX").GetProperty("Default").GetValue(Nothing)
 
   Public Sub Configure()
     If m_Done Then Return
     m_Done = True
     Dim sAssembly As String = New Uri(GetType(TestSetup).Assembly.CodeBase).LocalPath
     Environment.CurrentDirectory = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(sAssembly), "..", "..", "..", ".."))
-    Dim oSettings As ApplicationSettingsBase = Type.GetType("DORVADEX.My.MySettings, DORVADEX").GetProperty("Default").GetValue(Nothing)
     Dim oSection As ClientSettingsSection = ConfigurationManager.OpenExeConfiguration(sAssembly).GetSectionGroup("applicationSettings").Sections("DORVADEX.My.MySettings")
     For Each oSetting As SettingElement In oSection.Settings
-      oSettings(oSetting.Name) = oSetting.Value.ValueXml.InnerText
+      Settings(oSetting.Name) = oSetting.Value.ValueXml.InnerText
     Next
-    App.SQLServerName = oSettings("SQLServerName")
-    App.SQLServerUser = oSettings("SQLServerUser")
-    App.SQLServerPassword = oSettings("SQLServerPassword")
-    App.SystemVDB = oSettings("SystemVDB")
+    App.SQLServerName = Settings("SQLServerName")
+    App.SQLServerUser = Settings("SQLServerUser")
+    App.SQLServerPassword = Settings("SQLServerPassword")
+    App.SystemVDB = Settings("SystemVDB")
   End Sub
 
   ''' <summary>
