@@ -149,15 +149,21 @@ Public Class BpEngine4
             End With
           End While
         End If
-        DbReaderClose(oReader)
 
       Catch ex As System.Exception
         bRes = False
         sError = ex.Message
       Finally
         If pbFeedback Then ShowMessageWAIT_box()
+        DbReaderClose(oReader)
         If oExchangeServiceClient IsNot Nothing Then
-          oExchangeServiceClient.Close()
+          ' A client that failed to open (Created on Mono, Faulted on .NET) or faulted in the call
+          ' throws on Close, so only an open one is closed and a faulted one is aborted.
+          If oExchangeServiceClient.State = CommunicationState.Opened Then
+            oExchangeServiceClient.Close()
+          ElseIf oExchangeServiceClient.State = CommunicationState.Faulted Then
+            oExchangeServiceClient.Abort()
+          End If
           oExchangeServiceClient = Nothing
         End If
       End Try
@@ -289,7 +295,13 @@ Public Class BpEngine4
         sRes = ex.Message
       Finally
         If oExchangeServiceClient IsNot Nothing Then
-          oExchangeServiceClient.Close()
+          ' A client that failed to open (Created on Mono, Faulted on .NET) or faulted in the call
+          ' throws on Close, so only an open one is closed and a faulted one is aborted.
+          If oExchangeServiceClient.State = CommunicationState.Opened Then
+            oExchangeServiceClient.Close()
+          ElseIf oExchangeServiceClient.State = CommunicationState.Faulted Then
+            oExchangeServiceClient.Abort()
+          End If
           oExchangeServiceClient = Nothing
         End If
       End Try
@@ -374,10 +386,11 @@ Public Class BpEngine4
     ' name without a dot gives an empty format.
     If sNomeAttachment.Contains(".") Then sFormatoAttachment = UCase(Mid(sNomeAttachment, InStrRev(sNomeAttachment, ".") + 1))
 
+    ' The texts are escaped, so a name or description holding "&" or "<" keeps the XML well formed.
     m_FeAttachmentTags &= vbNewLine & "<Allegati>" & vbNewLine &
-                          "<NomeAttachment>" & sNomeAttachment & "</NomeAttachment>" & vbNewLine &
-                          "<FormatoAttachment>" & sFormatoAttachment & "</FormatoAttachment>" & vbNewLine &
-                          "<DescrizioneAttachment>" & sDescrizioneAttachment & "</DescrizioneAttachment>" & vbNewLine &
+                          "<NomeAttachment>" & System.Security.SecurityElement.Escape(sNomeAttachment) & "</NomeAttachment>" & vbNewLine &
+                          "<FormatoAttachment>" & System.Security.SecurityElement.Escape(sFormatoAttachment) & "</FormatoAttachment>" & vbNewLine &
+                          "<DescrizioneAttachment>" & System.Security.SecurityElement.Escape(sDescrizioneAttachment) & "</DescrizioneAttachment>" & vbNewLine &
                           "<Attachment>" & sAttachment & "</Attachment>" & vbNewLine &
                           "</Allegati>"
   End Sub

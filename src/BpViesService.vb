@@ -161,6 +161,7 @@ Public Class BpViesService
                 errMessage = ""
                 errStateComment = ""
 
+                CheckReturn.VatNumber = ""
                 CheckReturn.ViesVatDate = Date.MinValue
                 CheckReturn.VatChecked = False
                 CheckReturn.VatOk = False

@@ -41,8 +41,9 @@ Public Class frmSwConfig
     ' False when saving, so the two calls must stay paired.
     DbValue = DorvadexStringHEX(CStr(DbValue), True)
     Dim DbValue_BITs As String = DbValue.Split("|"c)(0)
-    ' The stored value must contain a '|' separator, because index 1 is read without a check.
-    Dim DbValue_Sessions As Integer = CvInt(DbValue.Split("|"c)(1))
+    ' The '|' added keeps index 1 present when no configuration is stored yet, as on first run;
+    ' the sessions then read 0.
+    Dim DbValue_Sessions As Integer = CvInt((DbValue & "|").Split("|"c)(1))
     Dim BITs_ModuleIDs As String = Bits_Tokens(DbValue_BITs)
 
     Dim VistaDbReader As VistaDBDataReader = Nothing

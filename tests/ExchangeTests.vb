@@ -102,13 +102,19 @@ Public Class ExchangeTests
     Assert.Equal({"4|", "4|"}, {Outcome(a), Outcome(b)})
   End Sub
 
-  <Fact>
-  Public Sub Validate_ServiceUnreachable_MinusOneStored()
+  ' Unreachable, and an http address that the client, set for transport security, fails to open.
+  <Theory>
+  <InlineData("https://localhost:1/ExchangeService.svc")>
+  <InlineData("http://localhost:8443/ExchangeService.svc")>
+  Public Sub Validate_ServiceUnreachableOrNotOpened_MinusOneStored(address As String)
     Dim doc As Integer = NewDoc(Good)
+    Dim file As String = Path.Combine(Path.GetTempPath(), "ok_" & Unique & ".xml")
+    IO.File.WriteAllText(file, Good)
     Dim url As String = ExchangeUrl
-    ExchangeUrl = "https://localhost:1/ExchangeService.svc"
+    ExchangeUrl = address
     Try
       Assert.Equal(-1, BpEngine4.FE_XmlValidate(5, doc.ToString(), False, False))
+      Assert.NotEqual("", BpEngine4.FE_XmlValidateContent(file))
     Finally
       ExchangeUrl = url
     End Try

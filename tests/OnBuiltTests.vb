@@ -89,15 +89,18 @@ Public Class OnBuiltTests
   End Sub
 
   <Fact>
-  Public Sub AttachmentsOnly_NoCourtesyCopy()
-    Dim doc As Integer = NewDoc(Nothing, "a.xml", "<a/>")
+  Public Sub AttachmentsOnly_AfterAnotherDocument_NoCourtesyCopyNorItsTags_TextsEscaped()
+    BpEngine4.FE_XmlOnBuilt(NewDoc("FE_CORTESIA", "c.txt", "c"))
+    Dim doc As Integer = NewDoc(Nothing, "R&D <1>.xml", "<a/>")
 
     BpEngine4.FE_XmlOnBuilt(doc)
 
-    Assert.Equal({"1|a.xml|Allegato a.xml|" & B64("<a/>")}, Rows(doc).ToArray())
-    Dim x As String = StoredXml(doc)
-    Assert.Equal(1, x.Split({"<Allegati>"}, StringSplitOptions.None).Length - 1)
-    Assert.Contains("<FormatoAttachment>XML</FormatoAttachment>", x)
+    Assert.Equal({"1|R&D <1>.xml|Allegato R&D <1>.xml|" & B64("<a/>")}, Rows(doc).ToArray())
+    Dim d As New Xml.XmlDocument()
+    d.LoadXml(StoredXml(doc))
+    Dim tags = d.SelectNodes("/FatturaElettronica/FatturaElettronicaBody/Allegati")
+    Assert.Equal(1, tags.Count)
+    Assert.Equal({"R&D <1>.xml", "XML", "Allegato R&D <1>.xml"}, {tags(0)("NomeAttachment").InnerText, tags(0)("FormatoAttachment").InnerText, tags(0)("DescrizioneAttachment").InnerText})
   End Sub
 
   <Fact>

@@ -107,12 +107,19 @@ Public Class SwConfigTests
   End Sub
 
   <Fact>
-  Public Sub Opening_StoredCountZero_SelectsOne()
+  Public Sub Opening_StoredCountZeroOrNoConfiguration_SelectsOne()
     Using c = Connect("BpDataSystem")
       ' "<97 bits>|" is 196 hex digits; "30" is "0".
       Call New SqlCommand("Update [sys_db_cnf] Set CnfValue = Concat(Left(CnfValue, 196), '30')", c).ExecuteNonQuery()
     End Using
     Assert.Equal(1, Open().cmbSessions.SelectedItem)
+
+    Using c = Connect("BpDataSystem")
+      Call New SqlCommand("Delete From [sys_db_cnf]", c).ExecuteNonQuery()
+    End Using
+    Dim f = Open()
+    Assert.Equal(1, f.cmbSessions.SelectedItem)
+    Assert.Empty(CheckedIDs(f))
   End Sub
 
   <Fact>

@@ -8,6 +8,8 @@ Public Class ViesTests
   ' Each message as "ID:params" and each result as "ID|text|param", as the handlers receive them.
   Private ReadOnly Messages As New List(Of String)
   Private ReadOnly Results As New List(Of String)
+  ' CheckReturn.VatNumber as each result is raised.
+  Private ReadOnly ResultNumbers As New List(Of String)
   ' Answers to the YES_NO and RETRY_UNDO questions, in order.
   Private ReadOnly Answers As New Queue(Of Boolean)
 
@@ -22,12 +24,14 @@ Public Class ViesTests
 
   Private Sub OnResult(id As Integer, ByRef text As String, param As String)
     Results.Add(id & "|" & text & "|" & param)
+    ResultNumbers.Add(BpViesService.CheckReturn.VatNumber)
   End Sub
 
   Private Sub Check(numbers As String, Optional requester As String = "", Optional simulate As Status = Status.NONE,
       Optional retryAll As Boolean = False, Optional autoExclude As Boolean = True, Optional replies As Boolean() = Nothing)
     Messages.Clear()
     Results.Clear()
+    ResultNumbers.Clear()
     For Each a In If(replies, New Boolean() {}) : Answers.Enqueue(a) : Next
     Dim vies As New BpViesService(simulate)
     AddHandler vies.VatCheckOnMessage, AddressOf OnMessage
@@ -58,10 +62,11 @@ Public Class ViesTests
 
   <Fact>
   Public Sub InputRules_EmptyEntryNumericPrefixUnknownCountry_NoServiceCall()
-    Check(";12345;XX123")
-    Assert.Equal({"0|ERR: Numero di Partita I.V.A. assente.|",
-                  "0|ERR: Codice dello Stato Membro non valido.|",
+    Check("12345;;XX123")
+    Assert.Equal({"0|ERR: Codice dello Stato Membro non valido.|",
+                  "0|ERR: Numero di Partita I.V.A. assente.|",
                   "5|ERR: codice {0} non presente nella tabella degli stati membri.|XX"}, Results.ToArray())
+    Assert.Equal({"12345", "", "XX123"}, ResultNumbers.ToArray())
     Assert.Equal("ERR: codice XX non presente nella tabella degli stati membri.", BpViesService.CheckReturn.VatResultText)
     Assert.True(BpViesService.CheckReturn.VatErr)
   End Sub
