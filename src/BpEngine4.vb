@@ -157,13 +157,7 @@ Public Class BpEngine4
         If pbFeedback Then ShowMessageWAIT_box()
         DbReaderClose(oReader)
         If oExchangeServiceClient IsNot Nothing Then
-          ' A client that failed to open (Created on Mono, Faulted on .NET) or faulted in the call
-          ' throws on Close, so only an open one is closed and a faulted one is aborted.
-          If oExchangeServiceClient.State = CommunicationState.Opened Then
-            oExchangeServiceClient.Close()
-          ElseIf oExchangeServiceClient.State = CommunicationState.Faulted Then
-            oExchangeServiceClient.Abort()
-          End If
+          FE_ExchangeClient_close(oExchangeServiceClient)
           oExchangeServiceClient = Nothing
         End If
       End Try
@@ -295,13 +289,7 @@ Public Class BpEngine4
         sRes = ex.Message
       Finally
         If oExchangeServiceClient IsNot Nothing Then
-          ' A client that failed to open (Created on Mono, Faulted on .NET) or faulted in the call
-          ' throws on Close, so only an open one is closed and a faulted one is aborted.
-          If oExchangeServiceClient.State = CommunicationState.Opened Then
-            oExchangeServiceClient.Close()
-          ElseIf oExchangeServiceClient.State = CommunicationState.Faulted Then
-            oExchangeServiceClient.Abort()
-          End If
+          FE_ExchangeClient_close(oExchangeServiceClient)
           oExchangeServiceClient = Nothing
         End If
       End Try
@@ -309,6 +297,18 @@ Public Class BpEngine4
 
     Return sRes
   End Function
+
+  ''' <summary>
+  ''' A client that failed to open (Created on Mono, Faulted on .NET) or faulted in the call throws
+  ''' on Close, so only an open one is closed and a faulted one is aborted.
+  ''' </summary>
+  Private Shared Sub FE_ExchangeClient_close(ByVal poClient As GARRITIX_Exchange.ExchangeServiceClient)
+    If poClient.State = CommunicationState.Opened Then
+      poClient.Close()
+    ElseIf poClient.State = CommunicationState.Faulted Then
+      poClient.Abort()
+    End If
+  End Sub
 #End Region
 
 #Region " GARRITIX FE Class - Methods - Creazione XML "
