@@ -310,34 +310,34 @@ Public Class BpViesService
 
             Try
                 If resultApprox Then
-                    Dim name As String = ""
-                    Dim addres As String = ""
-                    Dim cmod As String = ""
-                    Dim csat As String = ""
-                    Dim comu As String = ""
-                    Dim tipo As String = ""
+                    Dim traderName As String = ""
+                    Dim traderCompanyType As String = ""
+                    Dim traderStreet As String = ""
+                    Dim traderPostcode As String = ""
+                    Dim traderCity As String = ""
+                    Dim traderAddress As String = ""
 
-                    Dim mtch_name As Boolean = Nothing
-                    Dim mtch_addr As Boolean = Nothing
-                    Dim mtch_city As Boolean = Nothing
-                    Dim mtch_zipc As Boolean = Nothing
-                    Dim mtch_type As Boolean = Nothing
+                    Dim nameMatchSpecified As Boolean
+                    Dim companyTypeMatchSpecified As Boolean
+                    Dim streetMatchSpecified As Boolean
+                    Dim postcodeMatchSpecified As Boolean
+                    Dim cityMatchSpecified As Boolean
 
-                    Dim mcod_name = 0 '0-NOT_PROCESSED, 1-INVALID, 2-VALID, 3-NOT_AVAILABLE
-                    Dim mcod_addr = 0
-                    Dim mcod_city = 0
-                    Dim mcod_zipc = 0
-                    Dim mcod_type = 0
+                    Dim nameMatch = 0 '0-NOT_PROCESSED, 1-INVALID, 2-VALID, 3-NOT_AVAILABLE
+                    Dim companyTypeMatch = 0
+                    Dim streetMatch = 0
+                    Dim postcodeMatch = 0
+                    Dim cityMatch = 0
 
                     ' All outputs are by reference and positional. The proxy's parameter order
                     ' decides which variable receives which field, so moving one argument
                     ' swaps values silently.
-                    CheckReturn.ViesVatDate = m_ViesService.checkVatApprox(VatCountry, VatNumber, name, addres, cmod, csat, comu, m_RequesterCountry, m_RequesterVatNumber, resultBool, tipo, mcod_name, mtch_name, mcod_addr, mtch_addr, mcod_city, mtch_city, mcod_zipc, mtch_zipc, mcod_type, mtch_type, CheckReturn.ViesVatRequestID)
+                    CheckReturn.ViesVatDate = m_ViesService.checkVatApprox(VatCountry, VatNumber, traderName, traderCompanyType, traderStreet, traderPostcode, traderCity, m_RequesterCountry, m_RequesterVatNumber, resultBool, traderAddress, nameMatch, nameMatchSpecified, companyTypeMatch, companyTypeMatchSpecified, streetMatch, streetMatchSpecified, postcodeMatch, postcodeMatchSpecified, cityMatch, cityMatchSpecified, CheckReturn.ViesVatRequestID)
 
                     ' Nothing becomes "" so the trimming and Replace calls below always get a
                     ' string.
-                    CheckReturn.ViesVatName = IIf(name IsNot Nothing, name, "")
-                    CheckReturn.ViesVatAddress = IIf(tipo IsNot Nothing, tipo, "")
+                    CheckReturn.ViesVatName = IIf(traderName IsNot Nothing, traderName, "")
+                    CheckReturn.ViesVatAddress = IIf(traderAddress IsNot Nothing, traderAddress, "")
 
                 Else
                     CheckReturn.ViesVatDate = m_ViesService.checkVat(VatCountry, VatNumber, resultBool, CheckReturn.ViesVatName, CheckReturn.ViesVatAddress)
