@@ -38,7 +38,7 @@ Public Class BpEngine4
     Dim bRes As Boolean
 
     'Verifica autorizzazioni e prerequisiti
-    bRes = CBool(DbRead(Nothing, "dbo.[uspEnvironRead]", "", AppConvertAsEnum.AppConvert_Auto, New Object() {("AppFepaValidate")}))
+    bRes = CBool(DbRead(Nothing, "dbo.[uspEnvironRead]", "", AppConvertAsEnum.AppConvert_Auto, New Object() {"AppFepaValidate"}))
     If bRes Then
       bRes = IsInternetConnected()
       If Not bRes Then
@@ -101,8 +101,8 @@ Public Class BpEngine4
       ' These limits replace the WCF 64 KB default so large invoice XML fits. In buffered mode
       ' MaxBufferSize must equal MaxReceivedMessageSize.
       oBasicHttpBinding.MaxBufferSize = Int32.MaxValue
-      oBasicHttpBinding.MaxBufferPoolSize = 2147483647
-      oBasicHttpBinding.MaxReceivedMessageSize = 2147483647
+      oBasicHttpBinding.MaxBufferPoolSize = Int32.MaxValue
+      oBasicHttpBinding.MaxReceivedMessageSize = Int32.MaxValue
       ' Transport security needs an https address; WCF rejects an http endpoint in this mode.
       oBasicHttpBinding.Security.Mode = BasicHttpSecurityMode.Transport
 
@@ -122,7 +122,7 @@ Public Class BpEngine4
         oExchangeServiceClient.Open()
 
         ' Elabora la lista dei file XML
-        If DbReaderOpen(oReader, "dbo.[uspFepaXML_validate]", True, New Object() {(psDocsList)}) Then
+        If DbReaderOpen(oReader, "dbo.[uspFepaXML_validate]", True, New Object() {psDocsList}) Then
           While oReader.Read
             iCount += 1
             With oReader
@@ -265,8 +265,8 @@ Public Class BpEngine4
       oBasicHttpBinding.SendTimeout = System.TimeSpan.FromMinutes(iFepaSendTimeout)
       oBasicHttpBinding.ReceiveTimeout = System.TimeSpan.FromMinutes(iFepaReceiveTimeout)
       oBasicHttpBinding.MaxBufferSize = Int32.MaxValue
-      oBasicHttpBinding.MaxBufferPoolSize = 2147483647
-      oBasicHttpBinding.MaxReceivedMessageSize = 2147483647
+      oBasicHttpBinding.MaxBufferPoolSize = Int32.MaxValue
+      oBasicHttpBinding.MaxReceivedMessageSize = Int32.MaxValue
       oBasicHttpBinding.Security.Mode = BasicHttpSecurityMode.Transport
 
       Try
@@ -280,7 +280,6 @@ Public Class BpEngine4
 
         oExchangeState = oExchangeServiceClient.Exchange_ValidateXML(sApiKey, oFileContent, sFileName)
         If oExchangeState.IsErrorExchange Then
-          Dim iCode As Integer = oExchangeState.ErrorCode
           sRes = oExchangeState.Message
         End If
 
