@@ -280,7 +280,7 @@ Public Class frmSwConfig
     End Try
   End Sub
 
-  Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoNumber.LinkClicked
+  Private Sub linkInfoNumber_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoNumber.LinkClicked
 
     Call UrlOpen("tel:0100000000")
 
@@ -292,7 +292,7 @@ Public Class frmSwConfig
 
   End Sub
 
-  Private Sub LinkLabel1_LinkClicked_1(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoEmail.LinkClicked
+  Private Sub linkInfoEmail_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkInfoEmail.LinkClicked
 
     Call UrlOpen("mailto:info@fabrikam.example?subject=Rinnovo%20Licenza%20BEE.P&cc=backoffice@fabrikam.example")
 
