@@ -92,10 +92,11 @@ Public Module BpEngine1
     End Select
   End Function
 
-  Private Function DbConnString(ByVal psDatabase As String) As String
+  Friend Function DbConnString(ByVal psDatabase As String) As String
     Dim sCnStr As String = "Data Source=" & App.SQLServerName & ";" &
                            "Initial Catalog=" & psDatabase & ";"
 
+    ' A non-empty user name selects SQL login; otherwise Windows integrated security is used.
     If Len(App.SQLServerUser) Then
       sCnStr &= "User Id=" & App.SQLServerUser & ";" &
                 "Password=" & App.SQLServerPassword & ";"

@@ -534,16 +534,7 @@ Public Class BpEngine4
     Dim sCnStr As String
 
     'Preparazione
-    sCnStr = "Provider=SQLOLEDB.1;" &
-             "Data Source=" & App.SQLServerName & ";" &
-             "Initial Catalog=" & sAppDbms & ";"
-    ' A non-empty user name selects SQL login; otherwise Windows integrated security is used.
-    If Len(App.SQLServerUser) Then
-      sCnStr &= "User Id=" & App.SQLServerUser & ";" &
-                "Password=" & App.SQLServerPassword & ";"
-    Else
-      sCnStr &= "Integrated Security=SSPI;"
-    End If
+    sCnStr = "Provider=SQLOLEDB.1;" & DbConnString(sAppDbms)
 
     'Impostazione
     Try
